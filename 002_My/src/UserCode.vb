@@ -4,7 +4,7 @@ Imports Foxtable
 Imports Foxtable.WinForm
 
 
-Public Module UserCode
+Partial Public Module UserCode
 
     Sub A3nGqLAA33SGoEVIY(ByVal e As Foxtable.ControlEventArgs)
         '开始
