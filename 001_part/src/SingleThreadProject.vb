@@ -5,11 +5,11 @@ Imports Foxtable
 Partial Public Module UserCode
     Public Sub Server_UserLogging(ByVal e As Server_UserLoggingEventArgs)
         Dim n As String = e.UserName
-        Dim uid() As String = n.Split(".")
+        Dim uid() As String = (n & ".").Split(".")
         Dim dr As DataRow = DataTables("用户").Find("部门 = '" & uid(0).Replace("'", "''") & "' And 姓名 = '" & uid(1).Replace("'", "''") & "'", "", 0)
         If dr Is Nothing Then
             e.Message = "用户名错误!"
-        ElseIf dr("密码") <> e.Password Then
+        ElseIf Not dr("密码").Equals(e.Password) Then
             e.Message = "登录密码错误!"
         Else
             '验证成功，可以登录
@@ -24,9 +24,9 @@ Partial Public Module UserCode
 
     Public Sub Server_UserChangePassword(ByVal e As Server_ChangeUserPasswordEventArgs)
         Dim n As String = e.UserName
-        Dim uid() As String = n.Split(".")
+        Dim uid() As String = (n & ".").Split(".")
         Dim dr As DataRow = DataTables("用户").Find("部门 = '" & uid(0).Replace("'", "''") & "' And 姓名 = '" & uid(1).Replace("'", "''") & "'", "", 0)
-        If dr Is Nothing OrElse dr("密码") <> e.OldPassword Then
+        If dr Is Nothing OrElse Not dr("密码").Equals(e.OldPassword) Then
             e.ReturnMessage = "原密码不符!"
         Else
             dr("密码") = e.NewPassword

@@ -38,9 +38,11 @@ Partial Public Module UserCode
             End If
         Next
 
-        ' If nothing is ticked, the saved friend list is left unchanged.
+        ' If nothing is ticked, the saved friend list is cleared.
         If strFriend > "" Then
             Tables("用户").Current.Item("好友") = strFriend.Trim(",")
+        Else
+            Tables("用户").Current.Item("好友") = ""
         End If
         e.Form.Close()
     End Sub
