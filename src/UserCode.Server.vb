@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports Foxtable
 
-Partial Public Module UserCode
+Public Module UserCode
     Public Sub Server_UserLogging(ByVal e As Server_UserLoggingEventArgs)
         Dim n As String = e.UserName
         Dim uid() As String = (n & ".").Split(".")
