@@ -17,23 +17,23 @@ Public Module Example
         For i = 0 To 3
             server.Form.Controls(names(i)) = New Control With {.Value = args(4 + i)}
         Next
-        UserCode.A3nGqLAA33SGoEVIY(server)
+        UserCode.StartServer(server)
         Console.WriteLine($"{QQServer.ServerIP}:{QQServer.ServerPort} {QQServer.HeartbeatInterval} {QQServer.HeartbeatTimeout} {QQServer.Running}")
-        UserCode.AIhN8UBxvOaVI00uw(server)
-        UserCode.ASQ2xyxK0VxaIDQZ7(server)
+        UserCode.StopServer(server)
+        UserCode.CloseForm(server)
         Console.WriteLine($"{QQServer.Running} {server.Form.Closed}")
 
         Dim friends As New ControlEventArgs With {.Form = New Form}
         Dim tree As New TreeView
         friends.Form.Controls("Label1") = New Control
         friends.Form.Controls("TreeView1") = tree
-        UserCode.Au9mCqGen1nqpeNcm(friends)
+        UserCode.FriendsFormOpened(friends)
         Console.WriteLine(friends.Form.Controls("Label1").Text)
         For Each node In tree.AllNodes
             Console.WriteLine(node.FullName & If(node.Checked, " ✓", ""))
             node.Checked = True
         Next
-        UserCode.A4ZkUfZ1iiVnY2tdf(friends)
+        UserCode.SaveFriendsAndClose(friends)
         Console.WriteLine(Tables("用户").Current("好友"))
     End Sub
 End Module

@@ -6,7 +6,7 @@ Imports Foxtable.WinForm
 
 Partial Public Module UserCode
 
-    Sub A3nGqLAA33SGoEVIY(ByVal e As Foxtable.ControlEventArgs)
+    Sub StartServer(ByVal e As Foxtable.ControlEventArgs)
         '开始
         QQServer.ServerIP = e.Form.Controls("txtIP").Value
         QQServer.ServerPort = e.Form.Controls("txtPort").Value
@@ -17,13 +17,13 @@ Partial Public Module UserCode
         QQServer.Start()
     End Sub
 
-    Sub AIhN8UBxvOaVI00uw(ByVal e As Foxtable.ControlEventArgs)
+    Sub StopServer(ByVal e As Foxtable.ControlEventArgs)
         '停止
         QQServer.Stop()
     End Sub
 
 
-    Sub A4ZkUfZ1iiVnY2tdf(ByVal e As Foxtable.ControlEventArgs)
+    Sub SaveFriendsAndClose(ByVal e As Foxtable.ControlEventArgs)
         '关闭
         Dim strFriend As String
         Dim treeview1 As TreeView
@@ -47,7 +47,7 @@ Partial Public Module UserCode
         e.Form.Close()
     End Sub
 
-    Sub Au9mCqGen1nqpeNcm(ByVal e As Foxtable.FormEventArgs)
+    Sub FriendsFormOpened(ByVal e As Foxtable.FormEventArgs)
         '窗体打开
         Dim row As Row = Tables("用户").Current
         Dim treeview1 As TreeView = e.Form.Controls("TreeView1")
@@ -66,7 +66,7 @@ Partial Public Module UserCode
         Next
     End Sub
 
-    Sub ASQ2xyxK0VxaIDQZ7(ByVal e As Foxtable.ControlEventArgs)
+    Sub CloseForm(ByVal e As Foxtable.ControlEventArgs)
         e.Form.Close()
     End Sub
 
